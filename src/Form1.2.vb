@@ -70,12 +70,10 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
     Dim hwndtaskbarbutton As Integer
 
 
-    Private Function GetWindowLong(ByVal hWnd As IntPtr, ByVal nIndex As Integer) As Integer
-
+    <DllImport("user32.dll")> Private Shared Function GetWindowLong(ByVal hWnd As IntPtr, ByVal nIndex As Integer) As Integer
     End Function
 
-    Private Function SetWindowLong(ByVal hWnd As IntPtr, ByVal nIndex As Integer, ByVal dwNewLong As IntPtr) As Integer
-
+    <DllImport("user32.dll")> Private Shared Function SetWindowLong(ByVal hWnd As IntPtr, ByVal nIndex As Integer, ByVal dwNewLong As IntPtr) As Integer
     End Function
 
     ''' <summary>
@@ -278,6 +276,7 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
         ' This matches on both class and caption. When no such window exists the handle stored is
         ' 0.
         hwndtaskbarbutton = CInt(FindWindow("ImmersiveLauncher", "Start menu"))
+        TextBox2.Text = hwndtaskbarbutton.ToString
 
     End Sub
 
