@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 Friend Class Program
-    Private Shared Sub Main(args As String())
+    Public Shared Sub Main(args As String())
         Dim currentTaskbar As Taskbar = New Taskbar()
         Console.WriteLine("Position: {0}, AlwaysOnTop: {1}; AutoHide: {2}; Bounds: {3}", currentTaskbar.Position, currentTaskbar.AlwaysOnTop, currentTaskbar.AutoHide, currentTaskbar.Bounds)
         ' Keeps the console window open until Enter is pressed.
@@ -156,7 +156,7 @@ Public NotInheritable Class User32
     <DllImport("user32.dll", SetLastError:=True)>
     Public Shared Function FindWindow(ByVal lpClassName As [String], ByVal lpWindowName As [String]) As IntPtr
     End Function
-    Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, ByVal lpsz1 As String, ByVal lpsz2 As String) As Integer
+    Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpsz1 As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpsz2 As String) As Integer
 
     <DllImport("user32.dll", EntryPoint:="FindWindow", CharSet:=CharSet.Auto, SetLastError:=True)>
     Public Shared Function FindWindowByClass(ByVal lpClassName As String, ByVal zero As IntPtr) As IntPtr
