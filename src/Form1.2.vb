@@ -190,10 +190,12 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
             Else
 
                 ' The entry must read width*height, e.g. "1024*768" gives 1024 and 768. Typed text
-                ' with no "*" makes index (1) throw, and a non-numeric part fails the conversion
-                ' to Integer.
-                xwidth = Split(ComboBox1.Text, "*")(0)
-                xheight = Split(ComboBox1.Text, "*")(1)
+                ' that does not, or a cleared box, counts as no size picked, so 800*600 is used.
+                Dim size() As String = Split(ComboBox1.Text, "*")
+                If size.Length <> 2 OrElse Not Integer.TryParse(size(0), xwidth) OrElse Not Integer.TryParse(size(1), xheight) Then
+                    xwidth = 800
+                    xheight = 600
+                End If
             End If
             ' The window is pinned to the bottom-left corner of the working area. With a working
             ' area 1040 high and 800*600, top is 1040-600 = 440 and left is 0. Note that top is

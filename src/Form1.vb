@@ -81,7 +81,7 @@ Public NotInheritable Class Taskbar
         tbHandle = taskbarHandle
         rbHandle = User32.FindWindowEx(tbHandle, IntPtr.Zero, "ReBarWindow32", Nothing)
         nbHandle = User32.FindWindowEx(tbHandle, IntPtr.Zero, "TrayNotifyWnd", Nothing)
-        SyHandle = User32.FindWindowEx(tbHandle, IntPtr.Zero, "SysPager", Nothing)
+        SyHandle = User32.FindWindowEx(nbHandle, IntPtr.Zero, "SysPager", Nothing)
         bbHandle = User32.FindWindowEx(nbHandle, IntPtr.Zero, "Button", Nothing)
         Dim tempHandle As IntPtr
         ' The task list sits two levels under the rebar, inside MSTaskSwWClass, so it is looked up

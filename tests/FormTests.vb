@@ -20,7 +20,11 @@ Public Class FormTests
                 If onTick IsNot Nothing Then onTick(form)
                 If Not form.IsDisposed Then form.Close()
             End Sub
-        Call New Global.moderStart.My.MyApplication().Run(New String() {})
+        Try
+            Call New Global.moderStart.My.MyApplication().Run(New String() {})
+        Finally
+            form.Dispose()
+        End Try
         Return IO.File.ReadAllText(file)
     End Function
 
@@ -46,12 +50,14 @@ Public Class FormTests
     End Sub
 
     <Theory>
-    <InlineData(1, 1024, 768)>
-    <InlineData(-1, 800, 600)>
-    Public Sub CtrlShiftKPinsTheChosenSizeToTheBottomLeftAndExits(choice As Integer, width As Integer, height As Integer)
+    <InlineData("1024*768", 1024, 768)>
+    <InlineData(Nothing, 800, 600)>
+    <InlineData("1024", 800, 600)>
+    <InlineData("1024*", 800, 600)>
+    Public Sub CtrlShiftKPinsTheChosenSizeToTheBottomLeftAndExits(choice As String, width As Integer, height As Integer)
         Dim exited As Boolean
         Dim desktop As String = RunProgram(Sample & "keys 17 16 75" & vbLf,
-                                           prepare:=Sub(form) If choice >= 0 Then form.ComboBox1.SelectedIndex = choice,
+                                           prepare:=Sub(form) If choice IsNot Nothing Then form.ComboBox1.Text = choice,
                                            onTick:=Sub(form) exited = form.IsDisposed)
         Assert.Contains(String.Format(StartScreen, 0, Screen.PrimaryScreen.WorkingArea.Height - height, width, height), desktop)
         Assert.True(exited)
