@@ -76,28 +76,24 @@ Public NotInheritable Class Taskbar
     End Property
 
     Public Sub New()
-        Dim taskbarHandle As IntPtr = User32.FindWindow(ClassName, Nothing)
-        Dim trayHandle As IntPtr = User32.FindWindowEx(taskbarHandle, IntPtr.Zero, "TrayNotifyWnd", Nothing)
-        tbHandle = taskbarHandle
+        tbHandle = User32.FindWindow(ClassName, Nothing)
         rbHandle = User32.FindWindowEx(tbHandle, IntPtr.Zero, "ReBarWindow32", Nothing)
         nbHandle = User32.FindWindowEx(tbHandle, IntPtr.Zero, "TrayNotifyWnd", Nothing)
         SyHandle = User32.FindWindowEx(nbHandle, IntPtr.Zero, "SysPager", Nothing)
         bbHandle = User32.FindWindowEx(nbHandle, IntPtr.Zero, "Button", Nothing)
-        Dim tempHandle As IntPtr
         ' The task list sits two levels under the rebar, inside MSTaskSwWClass, so it is looked up
         ' in two steps.
-        tempHandle = User32.FindWindowEx(rbHandle, IntPtr.Zero, "MSTaskSwWClass", "Running applications")
-        tempHandle = User32.FindWindowEx(tempHandle, IntPtr.Zero, "MSTaskListWClass", "Running applications")
-        lbHandle = tempHandle
-        cbHandle = User32.FindWindowEx(trayHandle, IntPtr.Zero, "TrayClockWClass", Nothing)
-        dbHandle = User32.FindWindowEx(trayHandle, IntPtr.Zero, "TrayShowDesktopButtonWClass", Nothing)
+        lbHandle = User32.FindWindowEx(rbHandle, IntPtr.Zero, "MSTaskSwWClass", "Running applications")
+        lbHandle = User32.FindWindowEx(lbHandle, IntPtr.Zero, "MSTaskListWClass", "Running applications")
+        cbHandle = User32.FindWindowEx(nbHandle, IntPtr.Zero, "TrayClockWClass", Nothing)
+        dbHandle = User32.FindWindowEx(nbHandle, IntPtr.Zero, "TrayShowDesktopButtonWClass", Nothing)
 
         ' Populate with initial values
         Dim abd As New APPBARDATA()
         ' Windows reads cbSize to know the structure layout, so it has to be set before any
         ' SHAppBarMessage call.
         abd.cbSize = CUInt(Marshal.SizeOf(GetType(APPBARDATA)))
-        abd.hWnd = taskbarHandle
+        abd.hWnd = tbHandle
 
         ' GETTASKBARPOS fills abd.uEdge and abd.rc and returns nonzero on success, so zero means
         ' no position was read and the object would be left without values.
@@ -154,7 +150,7 @@ Public NotInheritable Class User32
     End Sub
 
     <DllImport("user32.dll", SetLastError:=True)>
-    Public Shared Function FindWindow(ByVal lpClassName As [String], ByVal lpWindowName As [String]) As IntPtr
+    Public Shared Function FindWindow(ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
     End Function
     Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpsz1 As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpsz2 As String) As Integer
 
