@@ -153,7 +153,6 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
         ' The pointer position is polled on every tick, so whichever window is under the pointer
         ' at the moment of the keypress is the one acted on.
         Dim hw As Integer = WindowFromPoint(MousePosition.X, MousePosition.Y)
-        Dim hwnd As Integer = WindowFromPoint(MousePosition.X, MousePosition.Y)
 
 
         ' GA_ROOT (2) climbs from the child under the pointer to its top-level window. A result of
@@ -178,8 +177,7 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
         If ctrl And shift And K Then
 
 
-            Dim mr As Rectangle = Screen.PrimaryScreen.WorkingArea
-            Dim mHeight As Integer = mr.Height
+            Dim mHeight As Integer = Screen.PrimaryScreen.WorkingArea.Height
             Dim xheight, xwidth As Integer
             ' The placeholder text means no size was picked, so 800*600 is used.
             If ComboBox1.Text = "Choose a Window Size..." Then
@@ -223,8 +221,8 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
         Dim attributes As WindowStyles
         Dim currStyles As WindowStyles
         Dim currExStyles As WindowStyles
-        currStyles = CInt(GetWindowLong(winhandle, GWL_STYLE))
-        currExStyles = CInt(GetWindowLong(winhandle, GWL_EXSTYLE))
+        currStyles = GetWindowLong(winhandle, GWL_STYLE)
+        currExStyles = GetWindowLong(winhandle, GWL_EXSTYLE)
         attributes = WindowStyles.WS_VISIBLE Or WindowStyles.WS_BORDER
 
         SetWindowLong(winhandle, GWL_STYLE, attributes)
@@ -239,8 +237,8 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
         Dim attributes As WindowStyles
         Dim currStyles As WindowStyles
         Dim currExStyles As WindowStyles
-        currStyles = CInt(GetWindowLong(winhandle, GWL_STYLE))
-        currExStyles = CInt(GetWindowLong(winhandle, GWL_EXSTYLE))
+        currStyles = GetWindowLong(winhandle, GWL_STYLE)
+        currExStyles = GetWindowLong(winhandle, GWL_EXSTYLE)
         attributes = WindowStyles.WS_VISIBLE Or WindowStyles.WS_BORDER
 
         SetWindowLong(winhandle, GWL_STYLE, attributes)
