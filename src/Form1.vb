@@ -67,7 +67,7 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
     Dim mSHeight As Integer
     Dim mSWidth As Integer
     Dim hwndtaskbar As Integer
-    Dim hwndtaskbarbutton As Integer
+    Dim hwndStartScreen As Integer
 
 
     <DllImport("user32.dll")> Private Shared Function GetWindowLong(ByVal hWnd As IntPtr, ByVal nIndex As Integer) As Integer
@@ -157,10 +157,10 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
 
         ' GA_ROOT (2) climbs from the child under the pointer to its top-level window. A result of
         ' 0 keeps the child handle instead.
-        Dim wh As Integer = GetAncestor(hw, gaRoot)
+        Dim ancestor As Integer = GetAncestor(hw, gaRoot)
 
-        If wh <> 0 Then
-            hw = wh
+        If ancestor <> 0 Then
+            hw = ancestor
         End If
 
         TextBox1.Text = hw.ToString
@@ -258,11 +258,11 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
-        GetStartButton()
+        GetStartScreen()
 
     End Sub
 
-    Private Sub GatTaskbar()
+    Private Sub GetTaskbar()
         Dim T As Taskbar = New Taskbar()
         taskbarHeight = T.Bounds.Height
         Dim mTop As Integer
@@ -271,12 +271,12 @@ Private Shared Function FindWindowByCaption(ByVal zero As IntPtr, ByVal lpWindow
         mLeft = T.Bounds.Left
     End Sub
 
-    Private Sub GetStartButton()
+    Private Sub GetStartScreen()
 
         ' This matches on both class and caption. When no such window exists the handle stored is
         ' 0.
-        hwndtaskbarbutton = CInt(FindWindow("ImmersiveLauncher", "Start menu"))
-        TextBox2.Text = hwndtaskbarbutton.ToString
+        hwndStartScreen = CInt(FindWindow("ImmersiveLauncher", "Start menu"))
+        TextBox2.Text = hwndStartScreen.ToString
 
     End Sub
 
